@@ -76,7 +76,7 @@ Public Class slicesEditor
                     If index > 0 Then
                         concatProcs = concatProcs + ","
                     End If
-                    concatProcs += procList.Items.Item(index)
+                    concatProcs += OpHist.GetTrimmedString(procList.Items.Item(index))
 
                     OpHist.SliceList.Items.Add(New String(CType(procList.Items.Item(index), Char())))
                 Next
