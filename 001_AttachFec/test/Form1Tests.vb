@@ -79,6 +79,12 @@ Public Class Form1Tests
         Assert.True(WaitForPane(">get version"))
         Assert.True(WaitForPane("fec stand-in"))
         Assert.StartsWith("request = get version sent", Ctl(Of Label)("statusLabel").Text)
+
+        ' Enter in the command box sends too, as the box's KeyDown event calls it.
+        Ctl(Of TextBox)("cmdText").Text = "get modules"
+        GetType(AttachFec.Form1).GetMethod("cmdText_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form, New KeyEventArgs(Keys.Enter)})
+        Assert.True(WaitForPane(">get modules"))
+        Assert.True(WaitForPane("modules: TESTFEC"))
     End Sub
 
     <Fact>

@@ -2,8 +2,9 @@
 """Stand-in for a front-end controller's (FEC's) command pipe, for AttachFec.
 
 Usage: fec.py FECNAME   -- listens on the Unix-domain socket FECNAME.ipc in $PIPE_DIR (default
-/tmp), which the kernel32 stand-in opens for \\\\.\\pipe\\FECNAME.ipc, and answers each command
-from its own state. While the debug level is above 0 it writes a debug line every second.
+/tmp), in message mode, which the kernel32 stand-in opens for \\\\.\\pipe\\FECNAME.ipc, and
+answers each command (one message) from its own state. While the debug level is above 0 it
+writes a debug line every second.
 """
 import os, selectors, socket, sys, time
 
