@@ -30,7 +30,7 @@ Public Class OpHistTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         answerer.Dispose()
-        With Global.OpHistMgr.My.MyProject.Forms
+        With Forms
             .statesEditor = Nothing
             .slicesEditor = Nothing
             .paramsEditor = Nothing
@@ -55,8 +55,15 @@ Public Class OpHistTests
         Next
     End Sub
 
+    ''' <summary>The program's default form instances, which the editors reach as OpHist.</summary>
+    Private ReadOnly Property Forms As Global.OpHistMgr.My.MyProject.MyForms
+        Get
+            Return Global.OpHistMgr.My.MyProject.Forms
+        End Get
+    End Property
+
     Private Function Main() As OpHist
-        Dim f As OpHist = Global.OpHistMgr.My.MyProject.Forms.OpHist
+        Dim f As OpHist = Forms.OpHist
         f.Show()
         Return f
     End Function
@@ -139,7 +146,7 @@ Public Class OpHistTests
     Private Sub EditRamp(ByVal f As OpHist)
         f.StatesList.SelectedIndex = 1
         Handler(f, "ContextMenuStrip2_Click")
-        Dim ed = Global.OpHistMgr.My.MyProject.Forms.statesEditor
+        Dim ed = Forms.statesEditor
         Assert.Equal({"PINJ", "PRUN"}, Items(ed.procList.Items))
         ed.descriptionBox.Text = "ramping up"
         ed.procCombo.Text = "new proc"
@@ -166,7 +173,7 @@ Public Class OpHistTests
         Dim f = Main()
         f.StatesList.SelectedIndex = 3
         Handler(f, "ContextMenuStrip2_Click")
-        Dim ed = Global.OpHistMgr.My.MyProject.Forms.statesEditor
+        Dim ed = Forms.statesEditor
         ed.triggerBox.Text = "beam lost"
         ed.OK_Button.PerformClick()
         Assert.Equal("beam_lost", f.states(4).name)
@@ -199,7 +206,7 @@ Public Class OpHistTests
     Public Sub EditSliceAddsAndRemovesSlicesAndUpdateSendsTheProfile()
         Dim f = Main()
         Handler(f, "ContextMenuStrip1_Click")
-        Dim ed = Global.OpHistMgr.My.MyProject.Forms.slicesEditor
+        Dim ed = Forms.slicesEditor
         Assert.Equal("slice", ed.typeCombo.Text)
         ed.sliceBox.Text = "Extra"
         ed.typeCombo.SelectedIndex = 1
@@ -212,7 +219,7 @@ Public Class OpHistTests
 
         f.ProfileList.SelectedIndex = 2
         Handler(f, "ContextMenuStrip1_Click")
-        ed = Global.OpHistMgr.My.MyProject.Forms.slicesEditor
+        ed = Forms.slicesEditor
         ed.removeStateBox.Checked = True
         ed.OK_Button.PerformClick()
         Assert.Equal("Faults(deleted)", f.ProfileList.Items(2))
@@ -226,7 +233,7 @@ Public Class OpHistTests
     Public Sub EditTrendParametersAddsAndDeletesAndUpdateSendsTheConfiguration()
         Dim f = Main()
         Handler(f, "ContextMenuStrip3_Click")
-        Dim ed = Global.OpHistMgr.My.MyProject.Forms.paramsEditor
+        Dim ed = Forms.paramsEditor
         Assert.Equal({"MAGNET1", "MAGNET2"}, Items(ed.paramDevBox.Items))
         ed.paramPrpBox.SelectedIndex = ed.paramPrpBox.FindStringExact("VOLTAGE")
         Assert.Equal({"PSU1", "PSU2"}, Items(ed.paramDevBox.Items))
@@ -247,7 +254,7 @@ Public Class OpHistTests
     Public Sub ATrendParameterNeedsADescription()
         Dim f = Main()
         Handler(f, "ContextMenuStrip3_Click")
-        Dim ed = Global.OpHistMgr.My.MyProject.Forms.paramsEditor
+        Dim ed = Forms.paramsEditor
         ed.paramTagBox.Text = ""
         ed.addButton.PerformClick()
         Assert.Single(dialogs)

@@ -15,7 +15,7 @@ namespace tine
 		/// <summary>Stores the text, cut to 64 characters and NUL padded.</summary>
 		public void SetName(string text)
 		{
-			byte[] b = Encoding.ASCII.GetBytes(text ?? "");
+			byte[] b = Encoding.ASCII.GetBytes(text);
 			fixed (byte* p = name)
 				for (int i = 0; i < 64; i++)
 					p[i] = i < b.Length ? b[i] : (byte)0;

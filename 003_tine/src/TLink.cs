@@ -27,22 +27,23 @@ namespace tine
 
 		public TLink(string devName, string devProperty, TDataType dout, TDataType din, LinkCode code)
 		{
-			this.devName = devName;
-			this.devProperty = devProperty;
-			this.dout = dout ?? TDataType.empty();
-			this.din = din ?? TDataType.empty();
-			this.code = code;
+			Attach(devName, devProperty, dout, din, code);
 		}
 
 		/// <summary>Points the link at another address and data, then executes it.</summary>
 		public int Execute(string devName, string devProperty, TDataType dout, TDataType din, LinkCode code, int timeout)
 		{
+			Attach(devName, devProperty, dout, din, code);
+			return Execute(timeout);
+		}
+
+		void Attach(string devName, string devProperty, TDataType dout, TDataType din, LinkCode code)
+		{
 			this.devName = devName;
 			this.devProperty = devProperty;
-			this.dout = dout ?? TDataType.empty();
-			this.din = din ?? TDataType.empty();
+			this.dout = dout;
+			this.din = din;
 			this.code = code;
-			return Execute(timeout);
 		}
 
 		/// <summary>

@@ -67,13 +67,13 @@ intptr_t WriteFile(intptr_t h, const char *buf, int n, int *written, void *overl
         sent += r;
     }
     *written = (int)sent;
-    return h > 0 && sent == n;
+    return sent == n;
 }
 
 /* reads up to n bytes and ends the text with a NUL */
 intptr_t ReadFile(intptr_t h, char *buf, int n, int *nread, void *overlapped)
 {
-    ssize_t r = h > 0 ? read((int)h, buf, n) : -1;
+    ssize_t r = read((int)h, buf, n);
     (void)overlapped;
     *nread = r > 0 ? (int)r : 0;
     buf[*nread] = 0;

@@ -8,7 +8,6 @@
  * A link that asks for output reads the entry; one with input only stores it; one with neither
  * stores an empty entry, so that a command such as RESTART leaves a trace.
  */
-#include <errno.h>
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
