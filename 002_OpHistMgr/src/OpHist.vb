@@ -1228,6 +1228,7 @@ Public Class OpHist
         'allocate lists
         configs(nConfigs).cfgListSize = Me.configs(0).cfgListSize
         ReDim configs(nConfigs).cfgList(Me.configs(0).cfgListSize - 1)
+        ReDim configs(nConfigs).prfList(-1)
 
         For i As Integer = 0 To Me.configs(0).cfgListSize - 1
             ' Assigning a McaCfg copies the structure, but its char arrays stay shared with

@@ -99,7 +99,7 @@ Public Class OpHistTests
 
         f.contextCombo.SelectedIndex = 1
         Assert.Equal({"IDLE", "SETUP", "STUDY"}, Items(f.StatesList.Items))
-        Assert.Equal({"STUDIES", "SHIFT"}, Items(f.CfgList.Items))
+        Assert.Equal({"SHIFT", "STUDIES"}, Items(f.CfgList.Items))
         Assert.Equal({"POSITION"}, f.paramPrp.ToArray())
     End Sub
 
@@ -187,10 +187,11 @@ Public Class OpHistTests
         EditRamp(f)
         f.updateButton.PerformClick()
         Assert.Empty(dialogs)
-        Assert.Equal({"RAMP"}, Entry("DEMO/STATE/STATELIST", 136))
-        Assert.Equal({"ramping up"}, Entry("DEMO/STATE/STATELIST", 136, 64))
-        Assert.Equal({"PRUN", "Pnew_proc"}, Entry("DEMO/STATE/PROCLIST", 136))
-        Assert.Equal({"Pnew_proc.csv"}, Entry("DEMO/STATE/PROCLIST", 136, 64).Skip(1).ToArray())
+        ' The state server merges the edited records into its lists; the others stay.
+        Assert.Equal({"INJECTION", "RAMP", "LUMI", "DUMP"}, Entry("DEMO/STATE/STATELIST", 136))
+        Assert.Equal({"filling the ring", "ramping up", "luminosity run", "beam dump"}, Entry("DEMO/STATE/STATELIST", 136, 64))
+        Assert.Equal({"PINJ", "PRUN", "PEND", "Pnew_proc"}, Entry("DEMO/STATE/PROCLIST", 136))
+        Assert.Equal({"Pnew_proc.csv"}, Entry("DEMO/STATE/PROCLIST", 136, 64).Skip(3).ToArray())
         Assert.Equal({"LUMI"}, Entry("DEMO/STATE/PRUN/PROCSTATES", 64))
         Assert.Equal({"RAMP"}, Entry("DEMO/STATE/Pnew_proc/PROCSTATES", 64))
         ' Four procedures against a STATECNT of three: the six active records get the next files.
@@ -262,7 +263,7 @@ Public Class OpHistTests
     End Sub
 
     <Fact>
-    Public Sub NewViewerConfigurationCopiesConfigurationZeroAndRefusesADuplicate()
+    Public Sub NewViewerConfigurationCopiesConfigurationZeroRefusesADuplicateAndIsSaved()
         Dim f = Main()
         answer = "NIGHT"
         Handler(f, "ContextMenuStrip4_Click")
@@ -274,6 +275,20 @@ Public Class OpHistTests
         Handler(f, "ContextMenuStrip4_Click")
         Assert.Equal(3, f.CfgList.Items.Count)
         Assert.Equal(3, dialogs.Count)
+
+        f.CfgList.SelectedIndex = 2
+        Handler(f, "ContextMenuStrip3_Click")
+        Dim ed = Forms.paramsEditor
+        ed.ParamList.SelectedIndex = 0
+        Handler(ed, "ParamList_DoubleClick")
+        ed.OK_Button.PerformClick()
+        f.updateButton.PerformClick()
+        Assert.Equal(3, dialogs.Count)
+        Assert.Equal({"supply 1 voltage"}, Entry("DEMO/STATE/NIGHT/CONFIGURATION", 596, 208))
+        Assert.Empty(Entry("DEMO/STATE/NIGHT/PROFILE", 608))
+        f.contextCombo.SelectedIndex = 1
+        f.contextCombo.SelectedIndex = 0
+        Assert.Equal({"DEFAULT", "EXPERT", "NIGHT"}, Items(f.CfgList.Items))
     End Sub
 
     <Fact>

@@ -1521,11 +1521,11 @@ namespace tine
 							int len = ((Array)data).Length;
 							object element;
 							IntPtr ptr = tdts.data;
-							for (int i = 0; i < len; i++)
+							for (int i = 0; length > 0 && i < len; i++)
 							{
 								// The source index wraps modulo length, so offset rotates which
 								// element goes first, e.g. length 4 and offset 1 gives order
-								// 1,2,3,0; a length of zero would divide by zero.
+								// 1,2,3,0; a length of zero marshals nothing.
 								element = ((Array)data).GetValue((i + offset) % length);
 								Marshal.StructureToPtr(element, ptr, true);
 								ptr = new IntPtr(ptr.ToInt64() + csiz);

@@ -124,6 +124,12 @@ namespace tine.Tests
 			Assert.Equal(2u, dout.GetDataArrayLength());
 			Assert.Equal("second", new string(got[1].name).TrimEnd('\0'));
 			Assert.Equal(2, got[1].value);
+
+			// An empty array is sent too, as a configuration with no profiles is.
+			din.SetDataArrayLength(0);
+			Assert.Equal(0, write.Execute(100));
+			Assert.Equal(0, read.Execute(100));
+			Assert.Equal(0u, dout.GetDataArrayLength());
 		}
 
 		[Fact]

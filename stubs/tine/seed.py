@@ -49,7 +49,6 @@ def context(store, ctx, states, procs, configs, tags, daq_devs):
     put(store, srv, "PROCLIST", TAGGED, [dcl_proc(p, len(s)) for p, s in procs], 136, "DclProc")
     for p, s in procs:
         names(store, srv + "/" + p, "PROCSTATES", s)
-    names(store, srv, "CONFIGURATION.NAM", [c for c, _, _ in configs])
     for c, params, profiles in configs:
         put(store, srv + "/" + c, "CONFIGURATION", TAGGED, [mca_cfg(ctx, *p) for p in params], 596, "McaCfg")
         put(store, srv + "/" + c, "PROFILE", TAGGED, [prf_cfg(*p) for p in profiles], 608, "PrfCfg")

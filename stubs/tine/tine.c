@@ -6,12 +6,15 @@
  * named by the environment variable TINE_STORE (default /tmp/tine-store). An entry is a header
  * (format, number of elements, element size, 16 character tag) followed by the element bytes.
  * A link that asks for output reads the entry; one with input only stores it; one with neither
- * stores an empty entry, so that a command such as RESTART leaves a trace.
+ * stores an empty entry, so that a command such as RESTART leaves a trace. As the state server
+ * does, a write to STATELIST or PROCLIST merges its records into the stored ones by name, and a
+ * read of P.NAM that no entry answers lists the devices below the address that hold P.
  */
 #include <stdint.h>
 #include <stdio.h>
 #include <stdlib.h>
 #include <string.h>
+#include <dirent.h>
 #include <sys/stat.h>
 
 typedef struct {
@@ -37,7 +40,7 @@ typedef struct {
 } EntryHeader;
 
 enum { fDOUBLE = 0, fINT16 = 1, fBYTE = 2, fINT32 = 3, fCHAR = 4, fFLOAT = 5, fINT64 = 6,
-       fTAGGED = 7, fBOOL = 33, fINVALID = 255,
+       fTAGGED = 7, fBOOL = 33, fNAME64 = 36, fINVALID = 255,
        /* unsigned sources of the Put calls, known only here */
        fUINT16 = 1001, fUINT32 = 1003 };
 
@@ -245,14 +248,30 @@ static int read_header(const char *path, FILE **f, EntryHeader *h)
     return 0;
 }
 
-/* reads the entry into d, at most its capacity, and gives d the number of elements that came */
+/* gives d at most its capacity of the n elements in buf, and the number of elements that came */
+static int deliver(DTYPE *d, const char *buf, int format, uint32_t elemSize, int n)
+{
+    int status = 0, es = element_size(d);
+    if ((uint32_t)n > d->dArrayLength)
+        n = (int)d->dArrayLength;
+    if (format == FMT(d))
+        for (int i = 0; i < n; i++)
+            memcpy((char *)d->data + (size_t)i * es, buf + (size_t)i * elemSize, elemSize < (uint32_t)es ? elemSize : (uint32_t)es);
+    else if (n > 0)
+        status = convert(buf, format, d->data, FMT(d), 0, n);
+    if (status == 0)
+        d->dArrayLength = (uint32_t)n;
+    return status;
+}
+
+/* reads the entry into d, at most its capacity */
 static int read_entry(const char *path, DTYPE *d)
 {
     EntryHeader h;
     FILE *f;
     char *buf;
-    int status, es = element_size(d), n = (int)d->dArrayLength;
-    if (d->data == NULL || es == 0)
+    int status, n = (int)d->dArrayLength;
+    if (d->data == NULL || element_size(d) == 0)
         return ERR_INVALID_ARGUMENT;
     if ((status = read_header(path, &f, &h)) != 0)
         return status;
@@ -261,15 +280,42 @@ static int read_entry(const char *path, DTYPE *d)
     buf = calloc((size_t)n + 1, h.elemSize + 1);
     if (fread(buf, h.elemSize, (size_t)n, f) != (size_t)n)
         status = ERR_INVALID_ARGUMENT;
-    else if (h.format == FMT(d))
-        for (int i = 0; i < n; i++)
-            memcpy((char *)d->data + (size_t)i * es, buf + (size_t)i * h.elemSize, h.elemSize < (uint32_t)es ? h.elemSize : (uint32_t)es);
-    else if (n > 0)
-        status = convert(buf, h.format, d->data, FMT(d), 0, n);
-    if (status == 0)
-        d->dArrayLength = (uint32_t)n;
+    else
+        status = deliver(d, buf, h.format, h.elemSize, n);
     free(buf);
     fclose(f);
+    return status;
+}
+
+static int by_name(const void *a, const void *b)
+{
+    return strcmp(a, b);
+}
+
+/* answers path, ADDRESS/P.NAM, with the sorted names (NAME64) of the devices below ADDRESS that hold an entry P */
+static int read_names(const char *path, DTYPE *d)
+{
+    char dir[4096], entry[8192], *buf = NULL;
+    const char *prp = strrchr(path, '/') + 1;
+    struct dirent *e;
+    struct stat st;
+    DIR *dp;
+    int n = 0, status;
+    snprintf(dir, sizeof dir, "%.*s", (int)(prp - 1 - path), path);
+    if ((dp = opendir(dir)) == NULL)
+        return ERR_NO_ENTRY;
+    while ((e = readdir(dp)) != NULL) {
+        snprintf(entry, sizeof entry, "%s/%s/%.*s", dir, e->d_name, (int)strlen(prp) - 4, prp);
+        if (e->d_name[0] == '.' || stat(entry, &st) != 0 || !S_ISREG(st.st_mode))
+            continue;
+        buf = realloc(buf, (size_t)(n + 1) * 64);
+        memset(buf + (size_t)n * 64, 0, 64);
+        snprintf(buf + (size_t)n++ * 64, 64, "%.63s", e->d_name);
+    }
+    closedir(dp);
+    qsort(buf, (size_t)n, 64, by_name);
+    status = n == 0 ? ERR_NO_ENTRY : deliver(d, buf, fNAME64, 64, n);
+    free(buf);
     return status;
 }
 
@@ -298,15 +344,57 @@ static int write_entry(char *path, const DTYPE *d)
     return 0;
 }
 
+/* merges the records of d into the stored entry by name (a record's first 64 bytes): a stored
+ * record of that name is replaced, a new name is appended, the others stay */
+static int merge_entry(char *path, const DTYPE *d)
+{
+    EntryHeader h;
+    FILE *f;
+    DTYPE merged = *d;
+    char *buf, *rec;
+    uint32_t i, k, es = (uint32_t)element_size(d);
+    int status;
+    if (read_header(path, &f, &h) != 0)
+        return write_entry(path, d);
+    buf = calloc((size_t)h.length + d->dArrayLength + 1, es + 1);
+    if (h.format != FMT(d) || h.elemSize != es || fread(buf, es, h.length, f) != h.length) {
+        fclose(f);
+        free(buf);
+        return write_entry(path, d);
+    }
+    fclose(f);
+    for (i = 0; i < d->dArrayLength; i++) {
+        rec = (char *)d->data + (size_t)i * es;
+        for (k = 0; k < h.length && strncmp(buf + (size_t)k * es, rec, 64) != 0; k++)
+            ;
+        memcpy(buf + (size_t)k * es, rec, es);
+        if (k == h.length)
+            h.length++;
+    }
+    merged.data = buf;
+    merged.dArrayLength = h.length;
+    status = write_entry(path, &merged);
+    free(buf);
+    return status;
+}
+
 int ExecLink(const char *devName, const char *devProperty, DTYPE *dout, DTYPE *din, short mode, int timeout)
 {
     char path[4096];
+    size_t len;
     int status = entry_path(devName, devProperty, path, sizeof path);
     (void)mode; (void)timeout;
     if (status != 0)
         return status;
-    if (dout != NULL && FMT(dout) != fINVALID)
-        return read_entry(path, dout);
+    if (dout != NULL && FMT(dout) != fINVALID) {
+        status = read_entry(path, dout);
+        len = strlen(devProperty);
+        if (status == ERR_NO_ENTRY && len > 4 && strcmp(devProperty + len - 4, ".NAM") == 0)
+            status = read_names(path, dout);
+        return status;
+    }
+    if (din != NULL && FMT(din) != fINVALID && (strcmp(devProperty, "STATELIST") == 0 || strcmp(devProperty, "PROCLIST") == 0))
+        return merge_entry(path, din);
     return write_entry(path, din != NULL && FMT(din) != fINVALID ? din : NULL);
 }
 
