@@ -353,16 +353,16 @@ static int merge_entry(char *path, const DTYPE *d)
     DTYPE merged = *d;
     char *buf, *rec;
     uint32_t i, k, es = (uint32_t)element_size(d);
-    int status;
+    int status, stored;
     if (read_header(path, &f, &h) != 0)
         return write_entry(path, d);
     buf = calloc((size_t)h.length + d->dArrayLength + 1, es + 1);
-    if (h.format != FMT(d) || h.elemSize != es || fread(buf, es, h.length, f) != h.length) {
-        fclose(f);
+    stored = h.format == FMT(d) && h.elemSize == es && fread(buf, es, h.length, f) == h.length;
+    fclose(f);
+    if (!stored) {
         free(buf);
         return write_entry(path, d);
     }
-    fclose(f);
     for (i = 0; i < d->dArrayLength; i++) {
         rec = (char *)d->data + (size_t)i * es;
         for (k = 0; k < h.length && strncmp(buf + (size_t)k * es, rec, 64) != 0; k++)
