@@ -103,7 +103,7 @@ Public Class Form1
 
         ' Any failure opening or reading the port file falls through to the status message.
         On Error GoTo openFailure
-        fp = File.Open(pipePortName, FileMode.Open, FileAccess.ReadWrite)
+        fp = File.Open(pipePortName, FileMode.Open, FileAccess.Read)
 
         ' read the integer port number from the service file identifying the pipe name
         ReDim iBuffer(64)
@@ -118,6 +118,7 @@ Public Class Form1
         ' Val stops at the first non-numeric character, so a trailing newline is ignored. An empty
         ' file gives 0.
         pipePort = Val(New String(portStr))
+        fp.Close()
 
         Return
 openFailure:
@@ -137,7 +138,9 @@ openFailure:
             sa.lpSecurityDescriptor = Nothing
             sa.nLength = Len(sa)
             ' &HC0000000 is GENERIC_READ Or GENERIC_WRITE.
-            pipeHandle = CreateFile(PipeName, &HC0000000, EFileShare.FILE_SHARE_NONE, Nothing, ECreationDisposition.OPEN_EXISTING, EFileAttributes.FILE_FLAG_OVERLAPPED, Nothing)
+            ' Opened for synchronous I/O, so each read and write has completed, with its byte count, when
+            ' the call returns.
+            pipeHandle = CreateFile(PipeName, &HC0000000, EFileShare.FILE_SHARE_NONE, Nothing, ECreationDisposition.OPEN_EXISTING, EFileAttributes.FILE_ATTRIBUTE_NORMAL, Nothing)
             If pipeHandle.IsInvalid Then
                 statusLabel.Text = "invalid pipeHandle " + Str(Marshal.GetLastWin32Error())
                 Exit Sub
@@ -159,6 +162,9 @@ openFailure:
         Else
             statusLabel.Text = "error sending request ! " + Str(Marshal.GetLastWin32Error())
             CloseHandle(pipeHandle)
+            ' The closed handle is dropped, so the next command opens the pipe again.
+            pipeHandle.SetHandleAsInvalid()
+            pipeHandle = New SafeFileHandle(IntPtr.Zero, True)
             Exit Sub
         End If
 

@@ -30,7 +30,7 @@ Public Module Kernel32
     End Enum
 
     Public Enum EFileAttributes As Integer
-        FILE_FLAG_OVERLAPPED = &H40000000
+        FILE_ATTRIBUTE_NORMAL = &H80
     End Enum
 
     <DllImport("kernel32", CharSet:=CharSet.Ansi, SetLastError:=True)> _

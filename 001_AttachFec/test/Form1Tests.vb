@@ -20,14 +20,21 @@ Public Class Form1Tests
         While Not Directory.Exists(Path.Combine(root, "stubs"))
             root = Path.GetDirectoryName(root.TrimEnd("/"c))
         End While
+        fecScript = Path.Combine(root, "stubs/fec/fec.py")
+        StartFec()
+        form = New AttachFec.Form1()
+        form.Show()
+    End Sub
+
+    Private ReadOnly fecScript As String
+
+    Private Sub StartFec()
         File.Delete(Path.Combine(pipeDir, "TESTFEC.ipc"))
-        fec = Process.Start(New ProcessStartInfo("python3", Path.Combine(root, "stubs/fec/fec.py") & " TESTFEC") With {.UseShellExecute = False})
+        fec = Process.Start(New ProcessStartInfo("python3", fecScript & " TESTFEC") With {.UseShellExecute = False})
         Dim sw = Stopwatch.StartNew()
         While Not File.Exists(Path.Combine(pipeDir, "TESTFEC.ipc")) And sw.ElapsedMilliseconds < 5000
             Threading.Thread.Sleep(50)
         End While
-        form = New AttachFec.Form1()
-        form.Show()
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -85,6 +92,20 @@ Public Class Form1Tests
         GetType(AttachFec.Form1).GetMethod("cmdText_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(form, {form, New KeyEventArgs(Keys.Enter)})
         Assert.True(WaitForPane(">get modules"))
         Assert.True(WaitForPane("modules: TESTFEC"))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedWriteReopensThePipeForTheNextCommand()
+        Attach()
+        Assert.True(WaitForPane("debug level set to 0"))
+        fec.Kill()
+        fec.WaitForExit()
+        StartFec()
+        Send("get time")
+        Assert.StartsWith("error sending request", Ctl(Of Label)("statusLabel").Text)
+        Send("get version")
+        Assert.StartsWith("request = get version sent", Ctl(Of Label)("statusLabel").Text)
+        Assert.True(WaitForPane("fec stand-in"))
     End Sub
 
     <Fact>
