@@ -71,7 +71,7 @@ Public Class OpHist
     Private Const PROFILES_BUFFER_SIZE As Integer = 50
     Private Const DAQ_BUFFER_SIZE As Integer = 100
     ''' <summary>
-    ''' Number of archive record sets that are deactivated and rewritten on every re-registration.
+    ''' Most archive record sets that are deactivated and rewritten on a re-registration.
     ''' </summary>
     Private Const DAQ_SET_SIZE As Integer = 6
 
@@ -149,6 +149,10 @@ Public Class OpHist
     Private daqRecs(DAQ_BUFFER_SIZE - 1) As DAQRec
     Private daqRecsActive(DAQ_SET_SIZE - 1) As DAQRec
     ''' <summary>
+    ''' Number of daqRecsActive entries that GetDaqRecordsFromServer filled.
+    ''' </summary>
+    Private nDaqRecsActive As Integer
+    ''' <summary>
     ''' A single keyword description, read and then written back under the new file name.
     ''' </summary>
     Private daqParams(0) As DAQPrm
@@ -182,7 +186,7 @@ Public Class OpHist
         Dim i, nStates As Integer
         nStates = UBound(states)
         For i = 0 To nStates
-            If newState.name = states(i).name Then
+            If GetTrimmedString(newState.name) = GetTrimmedString(states(i).name) Then
                 Exit Sub
             End If
         Next i
@@ -341,6 +345,7 @@ Public Class OpHist
                             MsgBox("received more active DAQ sets than expected !")
                             ' Exit Function here returns 0, so the caller continues with the sets
                             ' already copied.
+                            nDaqRecsActive = steprec
                             Exit Function
                         Else
                             daqRecsActive(steprec) = daqRecs(j)
@@ -349,8 +354,7 @@ Public Class OpHist
                     End If
                 Next
 
-                ' If nothing is active and fewer than DAQ_SET_SIZE records arrive, daqRecsActive
-                ' keeps its previous contents.
+                ' If nothing is active and fewer than DAQ_SET_SIZE records arrive, no set is taken.
                 If steprec = 0 And daqid >= DAQ_SET_SIZE Then
                     For j = daqid - DAQ_SET_SIZE To daqid - 1
                         daqRecsActive(steprec) = daqRecs(j)
@@ -358,6 +362,7 @@ Public Class OpHist
                     Next
                 End If
 
+                nDaqRecsActive = steprec
                 Exit Do
             End If
         Loop
@@ -379,7 +384,7 @@ Public Class OpHist
         Dim [ctype] As String
 
         For i = 0 To configs(index).prfList.Length - 1
-            [ctype] = New String(configs(index).prfList(i).type)
+            [ctype] = GetTrimmedString(New String(configs(index).prfList(i).type))
             ' Slices with no type characters, or with a type containing "deleted", are left out of
             ' the send.
             If [ctype].Length > 0 And Not [ctype].Contains("deleted") Then
@@ -917,7 +922,9 @@ Public Class OpHist
         Dim status As Integer
 
         k = CfgList.SelectedIndex
-
+        If k < 0 Then
+            Exit Sub
+        End If
 
         'get the list of parameters; currentIndex already points to the selected index
         If configs(k).cfgListSize = 0 Then
@@ -1082,6 +1089,9 @@ Public Class OpHist
         Dim i As Integer
 
         i = StatesList.SelectedIndex
+        If i < 0 Then
+            Exit Sub
+        End If
         Me.stateDescriptionLabel.Text = Me.states(i).tag
         Me.stateNumProcsLabel.Text = Val(GetNumberOfProcsFromState(CStr(StatesList.SelectedItem)))
 
@@ -1407,11 +1417,12 @@ Public Class OpHist
                     ' All sets are first written back as inactive. Then each one is pointed at a
                     ' new numbered file and reactivated. The final RECORD.INFO write must come
                     ' after every fn_key has been renamed.
-                    For i = 0 To DAQ_SET_SIZE - 1
+                    For i = 0 To nDaqRecsActive - 1
                         daqRecsActive(i).active = 0
                     Next
 
                     data = New TDataType(daqRecsActive)
+                    data.SetDataArrayLength(CUInt(nDaqRecsActive))
                     Do
                         status = link.Execute(archSrv, "RECORD.INFO", tnull, data, LinkCode.LNK_IMMEDIATE, 500)
 
@@ -1427,7 +1438,7 @@ Public Class OpHist
 
                     'get the name of the file to be created from the output source records
                     Dim ttdap = New TDataType(daqParams)
-                    For i = 0 To DAQ_SET_SIZE - 1
+                    For i = 0 To nDaqRecsActive - 1
                         fstr = New String(daqRecsActive(i).fn_key)
                         Do
                             ' Reads the keyword description of the current file into daqParams(0).
@@ -1478,6 +1489,7 @@ Public Class OpHist
 
                     Do
                         data = New TDataType(daqRecsActive)
+                        data.SetDataArrayLength(CUInt(nDaqRecsActive))
                         status = link.Execute(archSrv, "RECORD.INFO", tnull, data, LinkCode.LNK_IMMEDIATE, 500)
 
 

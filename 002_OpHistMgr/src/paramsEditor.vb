@@ -39,9 +39,8 @@ Public Class paramsEditor
                     paramDevBox.Items.Add(devices(idev))
                 End If
             Next idev
-            ' Assumes at least one device remains after filtering; with none, setting index 0
-            ' throws.
-            paramDevBox.SelectedIndex = 0
+            ' With no device left after filtering, none is selected.
+            If paramDevBox.Items.Count > 0 Then paramDevBox.SelectedIndex = 0
         End If
 
         ' The description defaults to the property name until the user edits it.
@@ -123,6 +122,7 @@ Public Class paramsEditor
                 If (desc = paramTagBox.Text) Then
                     Exit Sub
                 End If
+                newParam = False
                 Exit For
             End If
         Next idevice
@@ -141,11 +141,13 @@ Public Class paramsEditor
             OpHist.configs(iCfg).cfgListSize = nDev + 1
             ParamList.Items.Add(paramTagBox.Text)
             paramListChanged = True
-            OpHist.paramPrp.Add(paramTagBox.Text)
+            If Not OpHist.paramPrp.Contains(paramPrpBox.Text) Then OpHist.paramPrp.Add(paramPrpBox.Text)
 
             OpHist.ParamList.Items.Add(paramTagBox.Text)
         Else
-            OpHist.configs(iCfg).cfgList(idevice).desc = paramTagBox.Text
+            OpHist.configs(iCfg).cfgList(idevice).desc = OpHist.GetFilledCharArray(paramTagBox.Text, 64)
+            ParamList.Items(idevice) = paramTagBox.Text
+            OpHist.ParamList.Items(idevice) = paramTagBox.Text
         End If
         paramListChanged = True
 

@@ -55,7 +55,7 @@ Public Class slicesEditor
                 len = UBound(OpHist.configs(initialConfigIndex).prfList) + 1
             End If
             For index = 0 To len - 1
-                If (New String(OpHist.configs(initialConfigIndex).prfList(index).name)) = sliceBox.Text Then
+                If OpHist.GetTrimmedString(New String(OpHist.configs(initialConfigIndex).prfList(index).name)) = sliceBox.Text Then
                     alreadyListed = True
                     Exit For
                 End If
@@ -168,7 +168,8 @@ Public Class slicesEditor
         Else
             index = 0
         End If
-        procCombo.SelectedIndex = index
+        ' With no procedure offered, none is selected.
+        If index < procCombo.Items.Count Then procCombo.SelectedIndex = index
         colorLabel.BackColor = initialColor
     End Sub
 

@@ -143,12 +143,12 @@ Public Class statesEditor
 
         Dim newName As String
 
-        ' For example, "low oil" is stored as "Plow_oil".
-        If Len(procCombo.Text) > 0 And (Not procList.Items.Contains(procCombo.Text)) Then
-            newName = procCombo.Text
-            If Not newName.StartsWith("P") Then
-                newName = "P" + newName
-            End If
+        ' For example, "low oil" is stored as "Plow_oil"; a name already stored is not added again.
+        newName = procCombo.Text
+        If Not newName.StartsWith("P") Then
+            newName = "P" + newName
+        End If
+        If Len(procCombo.Text) > 0 And (Not procList.Items.Contains(makeValidName(newName))) Then
             procList.Items.Add(makeValidName(newName))
         End If
 

@@ -39,7 +39,7 @@ Public Class OpHistTests
         Directory.Delete(store, True)
     End Sub
 
-    ''' <summary>Answers an open InputBox or MsgBox: types the answer, if any, and presses OK.</summary>
+    ''' <summary>Answers an open InputBox with the answer and OK, a MsgBox with its cancel button.</summary>
     Private Sub AnswerDialogs(ByVal sender As Object, ByVal e As EventArgs)
         For Each d As Form In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
             dialogs.Add(d.Text)
@@ -51,7 +51,7 @@ Public Class OpHistTests
             For Each box As TextBox In all.OfType(Of TextBox)()
                 box.Text = answer
             Next
-            CType(d.AcceptButton, Button).PerformClick()
+            CType(If(all.OfType(Of TextBox)().Any(), d.AcceptButton, If(d.CancelButton, d.AcceptButton)), Button).PerformClick()
         Next
     End Sub
 
@@ -84,6 +84,13 @@ Public Class OpHistTests
         Return Enumerable.Range(0, n).Select(Function(i) Encoding.ASCII.GetString(bytes, 28 + i * recordSize + fieldOffset, fieldSize).Split(ChrW(0))(0)).ToArray()
     End Function
 
+    ''' <summary>Leaves a store entry with its header and no records.</summary>
+    Private Sub EmptyEntry(ByVal entryPath As String)
+        Dim bytes = File.ReadAllBytes(Path.Combine(store, entryPath)).Take(28).ToArray()
+        BitConverter.GetBytes(0).CopyTo(bytes, 4)
+        File.WriteAllBytes(Path.Combine(store, entryPath), bytes)
+    End Sub
+
     <Fact>
     Public Sub StartFillsEveryListFromTheFirstContext()
         Dim f = Main()
@@ -97,6 +104,9 @@ Public Class OpHistTests
         Assert.Equal({"Filling", "Physics", "Faults"}, Items(f.ProfileList.Items))
         Assert.Equal({"CURRENT", "VOLTAGE", "TEMPERATURE"}, f.paramPrp.ToArray())
 
+        ' A state and a configuration list left with no selection, as emptying them does.
+        f.StatesList.SelectedIndex = -1
+        f.CfgList.SelectedIndex = -1
         f.contextCombo.SelectedIndex = 1
         Assert.Equal({"IDLE", "SETUP", "STUDY"}, Items(f.StatesList.Items))
         Assert.Equal({"SHIFT", "STUDIES"}, Items(f.CfgList.Items))
@@ -151,6 +161,10 @@ Public Class OpHistTests
         ed.descriptionBox.Text = "ramping up"
         ed.procCombo.Text = "new proc"
         ed.addProcButton.PerformClick()
+        ' "INJ" is stored as PINJ, which is listed already.
+        ed.procCombo.Text = "INJ"
+        ed.addProcButton.PerformClick()
+        Assert.Equal({"PINJ", "PRUN", "Pnew_proc"}, Items(ed.procList.Items))
         ed.procList.SelectedIndex = 1
         Handler(ed, "procList_MouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
         ed.OK_Button.PerformClick()
@@ -204,6 +218,21 @@ Public Class OpHistTests
     End Sub
 
     <Fact>
+    Public Sub UpdateReregistersOnlyTheActiveArchiveRecords()
+        Dim records = Path.Combine(store, "DEMO/HISTORY/RECORD.INFO")
+        Dim bytes = File.ReadAllBytes(records)
+        For i As Integer = 2 To 5
+            BitConverter.GetBytes(0).CopyTo(bytes, 28 + i * 388 + 380)
+        Next
+        File.WriteAllBytes(records, bytes)
+        Dim f = Main()
+        EditRamp(f)
+        f.updateButton.PerformClick()
+        Assert.Empty(dialogs)
+        Assert.Equal({"STATEA2.csv", "STATEB2.csv"}, Entry("DEMO/HISTORY/RECORD.INFO", 388, 0, 80))
+    End Sub
+
+    <Fact>
     Public Sub EditSliceAddsAndRemovesSlicesAndUpdateSendsTheProfile()
         Dim f = Main()
         Handler(f, "ContextMenuStrip1_Click")
@@ -218,6 +247,12 @@ Public Class OpHistTests
         Assert.Equal("beam", f.GetTrimmedString(New String(f.configs(0).prfList(3).type)))
         Assert.Equal("INJECTION,RAMP,PEND", f.GetTrimmedString(New String(f.configs(0).prfList(3).states)))
 
+        ' A slice renamed to a name already listed adds nothing.
+        Handler(f, "ContextMenuStrip1_Click")
+        Forms.slicesEditor.sliceBox.Text = "Physics"
+        Forms.slicesEditor.OK_Button.PerformClick()
+        Assert.Equal(4, f.configs(0).prfList.Length)
+
         f.ProfileList.SelectedIndex = 2
         Handler(f, "ContextMenuStrip1_Click")
         ed = Forms.slicesEditor
@@ -231,6 +266,17 @@ Public Class OpHistTests
     End Sub
 
     <Fact>
+    Public Sub EditSliceOpensWithNoProceduresAndNoSlices()
+        EmptyEntry("DEMO/STATE/PROCLIST")
+        EmptyEntry("DEMO/STATE/DEFAULT/PROFILE")
+        Dim f = Main()
+        Handler(f, "ContextMenuStrip1_Click")
+        Forms.slicesEditor.sliceBox.Text = "Extra"
+        Forms.slicesEditor.OK_Button.PerformClick()
+        Assert.Equal({"Extra"}, Items(f.ProfileList.Items))
+    End Sub
+
+    <Fact>
     Public Sub EditTrendParametersAddsAndDeletesAndUpdateSendsTheConfiguration()
         Dim f = Main()
         Handler(f, "ContextMenuStrip3_Click")
@@ -241,13 +287,22 @@ Public Class OpHistTests
         ed.paramDevBox.SelectedIndex = 1
         ed.paramTagBox.Text = "supply 2 voltage"
         ed.addButton.PerformClick()
+        ' A parameter already listed gets the new description.
+        ed.paramDevBox.SelectedIndex = 0
+        ed.paramTagBox.Text = "supply one voltage"
+        ed.addButton.PerformClick()
+        Assert.Equal({"CURRENT", "VOLTAGE", "TEMPERATURE"}, f.paramPrp.ToArray())
+        ' A property whose devices are all gone offers none.
+        EmptyEntry("DEMO/ARCHIVER/TEMPERATURE.NAM")
+        ed.paramPrpBox.SelectedIndex = ed.paramPrpBox.FindStringExact("TEMPERATURE")
+        Assert.Empty(ed.paramDevBox.Items)
         ed.ParamList.SelectedIndex = 0
         Handler(ed, "ParamList_DoubleClick")
         ed.OK_Button.PerformClick()
-        Assert.Equal({"magnet 1 current(deleted)", "supply 1 voltage", "supply 2 voltage"}, Items(f.ParamList.Items))
+        Assert.Equal({"magnet 1 current(deleted)", "supply one voltage", "supply 2 voltage"}, Items(f.ParamList.Items))
 
         f.updateButton.PerformClick()
-        Assert.Equal({"supply 1 voltage", "supply 2 voltage"}, Entry("DEMO/STATE/DEFAULT/CONFIGURATION", 596, 208))
+        Assert.Equal({"supply one voltage", "supply 2 voltage"}, Entry("DEMO/STATE/DEFAULT/CONFIGURATION", 596, 208))
         Assert.Equal({"PSU1", "PSU2"}, Entry("DEMO/STATE/DEFAULT/CONFIGURATION", 596, 64))
     End Sub
 
