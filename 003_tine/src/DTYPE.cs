@@ -21,7 +21,8 @@ namespace tine
 	}
 
 	/// <summary>
-	/// Keeps a managed object (mmRef) together with the unmanaged buffer of its native size (umRef).
+	/// Keeps a managed object (mmRef) together with the unmanaged buffer of its native size (umRef),
+	/// which is freed with it.
 	/// </summary>
 	public class MemMgr
 	{
@@ -33,6 +34,11 @@ namespace tine
 			mmRef = data;
 			umRef = Marshal.AllocHGlobal(size);
 			Marshal.Copy(new byte[size], 0, umRef, size);
+		}
+
+		~MemMgr()
+		{
+			Marshal.FreeHGlobal(umRef);
 		}
 	}
 

@@ -2,6 +2,8 @@ using System;
 using System.Runtime.InteropServices;
 using w4.tango;
 using System.Collections.Generic;
+using System.Reflection;
+using System.Runtime.CompilerServices;
 
 namespace tine
 {
@@ -66,9 +68,10 @@ namespace tine
 		private object data;
 
 /// <summary>
-/// Memory management class to keep track of the allocated object data
+/// Memory management class to keep track of the allocated object data; an entry lives as long
+/// as its data object.
 /// </summary>	
-		static List<MemMgr> memLst = new List<MemMgr>();
+		static ConditionalWeakTable<object, MemMgr> memLst = new ConditionalWeakTable<object, MemMgr>();
 		/// <summary>
 		/// Get the IntPtr from the data object if it has already been allocated,
 		/// otherwise, first allocate a fixed block of memory and return the IntPtr
@@ -85,12 +88,10 @@ namespace tine
 			// Lookup is by reference identity, so one managed object is only ever given a single
 			// MemMgr entry, and its size is fixed by the first call; later calls with a different
 			// dataSize reuse the earlier block.
-			mm = memLst.Find(delegate(MemMgr m){return m.mmRef == data;});
-			
-			if (mm==null)
+			if (!memLst.TryGetValue(data, out mm))
 			{
 				mm = new MemMgr(data, dataSize);
-				memLst.Add(mm);
+				memLst.Add(data, mm);
 			}
 			return mm.umRef;
 		}
@@ -385,7 +386,7 @@ namespace tine
 		}
 		/// <summary>
 		/// Returns IntPtr.Zero for null and for element types with no case below; a non-array value
-		/// makes GetElementType return null, which gives TypeCode.Empty.
+		/// is looked up by its own type.
 		/// </summary>
 		unsafe static IntPtr GetTineDataPtr(object data, String cname)
 		{
@@ -399,7 +400,7 @@ namespace tine
 			{
 				throw new Exception("object is NOT a 1 dimensional array !");
 			}
-			Type eType = data.GetType().GetElementType();
+			Type eType = isArr ? data.GetType().GetElementType() : data.GetType();
 		
 			TypeCode tcode = Type.GetTypeCode(eType);
 
@@ -675,19 +676,15 @@ namespace tine
 		//pins down the memory for primitive data types
 		public TDataType(ref double data)
 		{
-			// GCHandle.Alloc is given a boxed copy of the value, so the pinned handle does not
-			// cover the caller's variable; the pointer stored in tdts.data comes from
-			// GetTineDataPtr instead.
+			// GCHandle.Alloc is given a boxed copy of the value; that pinned copy is what tdts.data
+			// points at, so the pointer stays valid after the caller's variable is gone.
 			gchData = GCHandle.Alloc(data, GCHandleType.Pinned);
 			this.data = data;
 			// The native layer expects the format as dataBase plus the wire code, e.g. 512 +
 			// fmtDOUBLE (0) = 512.
 			tdts.dFormat = (short)(dataBase + fmtDOUBLE);
 			tdts.dArrayLength = 1;
-			// The address is taken inside a fixed block that ends when GetTineDataPtr returns, so
-			// the pointer refers to the caller's ref argument only while that storage stays in
-			// place.
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		
@@ -698,7 +695,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtFLOAT);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -708,7 +705,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT16);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -718,7 +715,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT16);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -728,7 +725,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT32);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -738,7 +735,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT32);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -748,7 +745,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT64);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 		//pins down the memory for primitive data types
@@ -758,7 +755,7 @@ namespace tine
 			this.data = data;
 			tdts.dFormat = (short)(dataBase + fmtINT64);
 			tdts.dArrayLength = 1;
-			tdts.data = GetTineDataPtr(ref data);
+			tdts.data = gchData.AddrOfPinnedObject();
 			tdts.dTag = new char[tagLength];
 		}
 
@@ -852,9 +849,9 @@ namespace tine
 			}
 			tdts.dFormat = (short)(dataBase + tFormat);
 			tdts.dArrayLength = GetTineArrayLength(data);
-			// Arrays are pinned directly and passed by address; other objects go through
-			// GetTineDataPtr, which covers struct arrays and registered value types.
-			if (data is Array)
+			// Arrays and untagged values are pinned directly and passed by address; registered
+			// value types go through GetTineDataPtr.
+			if (data is Array || tFormat != fmtTAGGED)
 			{
 				gchData = GCHandle.Alloc(data, GCHandleType.Pinned);
 				tdts.data = gchData.AddrOfPinnedObject();
@@ -1158,9 +1155,9 @@ namespace tine
 			int tFormat = GetTineType(data);
 			Type dataType = data.GetType();
 			
-			// Type.IsByRef is false for the runtime type of any boxed object, so this returns
-			// errNotByRef for every non-array value.
-			if (dataType.IsByRef == false)//passing the object by reference is a must
+			// A structure is filled in place in its box below, which a boxed number cannot be;
+			// GetData(ref ...) reads those.
+			if (dataType.IsPrimitive)//passing the object by reference is a must
 				return errNotByRef;
 
 			switch (tFormat)
@@ -1174,7 +1171,9 @@ namespace tine
 						if (new string(tdts.dTag).CompareTo(cname) != 0)
 							return errTagMismatch;
 						
-						data = Marshal.PtrToStructure(tdts.data, dataType);
+						object read = Marshal.PtrToStructure(tdts.data, dataType);
+						foreach (FieldInfo field in dataType.GetFields(BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic))
+							field.SetValue(data, field.GetValue(read));
 					}
 					err = 0;
 					break;
@@ -1296,16 +1295,14 @@ namespace tine
 						int len = ((Array)data).Length;
 						object element;
 						IntPtr ptr = tdts.data;
-						// The loop stops once count passes dArrayLength, so at most dArrayLength+1
-						// elements are visited; each step moves the native pointer by the native
-						// struct size.
-						for (int i = 0; i < len; i++)
+						// At most dArrayLength elements are read; each step moves the native pointer
+						// by the native struct size.
+						for (int i = 0; i < len && count < tdts.dArrayLength; i++)
 						{
 							element = ((Array)data).GetValue((i + offset) % length);
 							((Array)data).SetValue(Marshal.PtrToStructure(ptr, element.GetType()), i);
 							ptr = new IntPtr(ptr.ToInt64() + csiz);
-							if (!(count++ < tdts.dArrayLength))
-								break;
+							count++;
 						}
 					}
 					err = 0;
@@ -1521,16 +1518,16 @@ namespace tine
 							int len = ((Array)data).Length;
 							object element;
 							IntPtr ptr = tdts.data;
-							for (int i = 0; length > 0 && i < len; i++)
+							for (int i = 0; length > 0 && i < len && count < tdts.dArrayLength; i++)
 							{
 								// The source index wraps modulo length, so offset rotates which
 								// element goes first, e.g. length 4 and offset 1 gives order
-								// 1,2,3,0; a length of zero marshals nothing.
+								// 1,2,3,0; a length of zero marshals nothing, and at most
+								// dArrayLength elements are marshalled.
 								element = ((Array)data).GetValue((i + offset) % length);
 								Marshal.StructureToPtr(element, ptr, true);
 								ptr = new IntPtr(ptr.ToInt64() + csiz);
-								if (!(count++ < tdts.dArrayLength))
-									break;
+								count++;
 							}
 							// After the loop, length is cut to the number of elements actually
 							// marshalled so the trimming below matches what was written.

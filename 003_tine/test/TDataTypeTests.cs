@@ -64,6 +64,24 @@ namespace tine.Tests
 			Assert.Equal("TestRec", recs.GetDataTag().TrimEnd('\0'));
 		}
 
+		static TDataType Wrap(double value)
+		{
+			return new TDataType(ref value);
+		}
+
+		[Fact]
+		public void SingleValuesAreHeldInTheirOwnCopy()
+		{
+			// The second call reuses the first one's stack frame.
+			TDataType first = Wrap(2.5), second = Wrap(9);
+			TDataType boxed = new TDataType((object)4.5);
+			double d = 0;
+			Assert.Equal(0, first.GetData(ref d));
+			Assert.Equal(2.5, d);
+			Assert.Equal(0, boxed.GetData(ref d));
+			Assert.Equal(4.5, d);
+		}
+
 		[Fact]
 		public void OnlyRegisteredStructuresAreTagged()
 		{
@@ -115,6 +133,8 @@ namespace tine.Tests
 			din.SetDataArrayLength(2);
 			TLink write = new TLink("/CTX/SRV/DEV", "RECS", tnull, din, LinkCode.LNK_IMMEDIATE);
 			Assert.Equal(0, write.Execute(100));
+			// Only the two records sent reach the native buffer (12 bytes each).
+			Assert.Equal(0, Marshal.ReadInt32(din.GetDTYPE().data, 2 * 12 + 8));
 
 			TestRec[] got = new TestRec[10];
 			TDataType dout = new TDataType(got);
@@ -124,12 +144,39 @@ namespace tine.Tests
 			Assert.Equal(2u, dout.GetDataArrayLength());
 			Assert.Equal("second", new string(got[1].name).TrimEnd('\0'));
 			Assert.Equal(2, got[1].value);
+			Assert.Null(got[2].name);
 
 			// An empty array is sent too, as a configuration with no profiles is.
 			din.SetDataArrayLength(0);
 			Assert.Equal(0, write.Execute(100));
 			Assert.Equal(0, read.Execute(100));
 			Assert.Equal(0u, dout.GetDataArrayLength());
+		}
+
+		[Fact]
+		public void LinkWritesASingleStructureAndAnotherReadsItIntoItsBox()
+		{
+			object sent = Rec("single", 7);
+			Assert.Equal(0, new TLink("/CTX/SRV/DEV", "REC", tnull, new TDataType(sent), LinkCode.LNK_IMMEDIATE).Execute(100));
+			object got = new TestRec();
+			Assert.Equal(0, new TLink("/CTX/SRV/DEV", "REC", new TDataType(got), tnull, LinkCode.LNK_PASSIVE).Execute(100));
+			Assert.Equal(7, ((TestRec)got).value);
+			Assert.Equal("single", new string(((TestRec)got).name).TrimEnd('\0'));
+		}
+
+		static WeakReference Abandoned()
+		{
+			return new WeakReference(new TDataType(new TestRec[3]).GetDataObject());
+		}
+
+		[Fact]
+		public void AnAbandonedStructureArrayIsCollected()
+		{
+			WeakReference wrapped = Abandoned();
+			GC.Collect();
+			GC.WaitForPendingFinalizers();
+			GC.Collect();
+			Assert.False(wrapped.IsAlive);
 		}
 
 		[Fact]
