@@ -1130,8 +1130,11 @@ Public Class OpHist
 
         i = StatesList.SelectedIndex
         statesEditor.stateIndex = i
-        statesEditor.triggerBox.Text = Me.states(i).name
-        statesEditor.descriptionBox.Text = Me.states(i).tag
+        ' With no state selected the editor opens empty, for a new state.
+        If i >= 0 Then
+            statesEditor.triggerBox.Text = Me.states(i).name
+            statesEditor.descriptionBox.Text = Me.states(i).tag
+        End If
 
         'fill the prodedures combo with the list of all procedures
         statesEditor.procCombo.Items.Clear()
@@ -1140,7 +1143,7 @@ Public Class OpHist
         Next
 
         'get all procedures that contain the state in the procList box of the stateEditor
-        Dim npros As Integer = Me.GetAllProcsForState(Me.states(i).name, procStrings)
+        Dim npros As Integer = Me.GetAllProcsForState(statesEditor.triggerBox.Text, procStrings)
 
         If npros > 0 Then
             statesEditor.procList.Items.Clear()

@@ -83,8 +83,8 @@ Public Class paramsEditor
         For idev = 0 To OpHist.paramPrp.Count - 1
             paramPrpBox.Items.Add(OpHist.paramPrp(idev))
         Next
-        ' Fills the fields from the first entry; an empty ParamList makes this throw.
-        ParamList.SelectedIndex = 0
+        ' Fills the fields from the first entry; an empty ParamList leaves them empty.
+        If ParamList.Items.Count > 0 Then ParamList.SelectedIndex = 0
 
     End Sub
 

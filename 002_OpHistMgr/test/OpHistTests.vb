@@ -266,7 +266,8 @@ Public Class OpHistTests
     End Sub
 
     <Fact>
-    Public Sub EditSliceOpensWithNoProceduresAndNoSlices()
+    Public Sub EditorsOpenOnEmptyLists()
+        EmptyEntry("DEMO/STATE/STATELIST")
         EmptyEntry("DEMO/STATE/PROCLIST")
         EmptyEntry("DEMO/STATE/DEFAULT/PROFILE")
         Dim f = Main()
@@ -274,6 +275,10 @@ Public Class OpHistTests
         Forms.slicesEditor.sliceBox.Text = "Extra"
         Forms.slicesEditor.OK_Button.PerformClick()
         Assert.Equal({"Extra"}, Items(f.ProfileList.Items))
+        Handler(f, "ContextMenuStrip2_Click")
+        Forms.statesEditor.triggerBox.Text = "FIRST"
+        Forms.statesEditor.OK_Button.PerformClick()
+        Assert.Equal({"FIRST"}, Items(f.StatesList.Items))
     End Sub
 
     <Fact>
