@@ -1,3 +1,5 @@
+using static tine.TDataType;
+
 namespace tine
 {
 	/// <summary>
@@ -12,7 +14,7 @@ namespace tine
 		{
 			switch (format % 256)
 			{
-				case 0: case 1: case 2: case 3: case 4: case 5: case 6: case 33:
+				case fmtDOUBLE: case fmtINT16: case fmtBYTE: case fmtINT32: case fmtCHAR: case fmtFLOAT: case fmtINT64: case fmtBOOL:
 					return true;
 				default:
 					return false;
@@ -26,39 +28,39 @@ namespace tine
 		{
 			switch (format % 256)
 			{
-				case 0: return 8;  // double
-				case 1: return 2;  // int16
-				case 2: return 1;  // byte
-				case 3: return 4;  // int32
-				case 4: return 1;  // char
-				case 5: return 4;  // float
-				case 6: return 8;  // int64
-				case 7: return 1;  // tagged: counted in bytes
-				case 8: return 8;  // NAME8
-				case 9: return 16; // NAME16
-				case 10: return 24; // NAME16FI
-				case 13: return 32; // NAME32
-				case 14: case 15: case 31: return 8; // FLTINT, INTINT, FLTFLT
-				case 18: case 25: case 26: case 43: return 12; // INTFLTINT, FLTFLTINT, FLTINTINT, INTINTINT
-				case 19: return 48; // NAME48
-				case 20: return 12; // NAME8I
-				case 21: return 20; // NAME16I
-				case 22: return 36; // NAME32I
-				case 23: return 52; // NAME48I
-				case 24: return 96; // DUSTRING
-				case 27: case 29: case 30: case 34: case 35: return 16; // INTFLTFLTFLT, INTINTINTINT, DWINDOW, INTINTFLTFLT, FLTINTFLTINT
-				case 33: return 1;  // bool
-				case 36: return 64; // NAME64
-				case 37: return 68; // NAME64I
-				case 40: return 16; // DBLDBL
-				case 41: return 32; // NAME16DBLDBL
-				case 42: return 24; // NAME16II
-				case 44: return 48; // NAME32DBLDBL
-				case 45: return 80; // NAME64DBLDBL
-				case 48: return 24; // DBLDBLDBL
-				case 49: return 88; // NAME64DBLDBLDBL
-				case 54: return 72; // NAME64DBL
-				case 57: return 1;  // string
+				case fmtDOUBLE: return 8;
+				case fmtINT16: return 2;
+				case fmtBYTE: return 1;
+				case fmtINT32: return 4;
+				case fmtCHAR: return 1;
+				case fmtFLOAT: return 4;
+				case fmtINT64: return 8;
+				case fmtTAGGED: return 1;  // counted in bytes
+				case fmtNAME8: return 8;
+				case fmtNAME16: return 16;
+				case fmtNAME16FI: return 24;
+				case fmtNAME32: return 32;
+				case fmtFLTINT: case fmtINTINT: case fmtFLTFLT: return 8;
+				case fmtINTFLTINT: case fmtFLTFLTINT: case fmtFLTINTINT: case fmtINTINTINT: return 12;
+				case fmtNAME48: return 48;
+				case fmtNAME8I: return 12;
+				case fmtNAME16I: return 20;
+				case fmtNAME32I: return 36;
+				case fmtNAME48I: return 52;
+				case fmtDUSTRING: return 96;
+				case fmtINTFLTFLTFLT: case fmtINTINTINTINT: case fmtDWINDOW: case fmtINTINTFLTFLT: case fmtFLTINTFLTINT: return 16;
+				case fmtBOOL: return 1;
+				case fmtNAME64: return 64;
+				case fmtNAME64I: return 68;
+				case fmtDBLDBL: return 16;
+				case fmtNAME16DBLDBL: return 32;
+				case fmtNAME16II: return 24;
+				case fmtNAME32DBLDBL: return 48;
+				case fmtNAME64DBLDBL: return 80;
+				case fmtDBLDBLDBL: return 24;
+				case fmtNAME64DBLDBLDBL: return 88;
+				case fmtNAME64DBL: return 72;
+				case fmtSTRING: return 1;
 				default: return 0;
 			}
 		}

@@ -10,49 +10,49 @@ namespace tine
 	public class TDataType
 	{
 		//format codes as used by the native layer
-		const byte fmtDOUBLE = 0;
-		const byte fmtINT16 = 1;
-		const byte fmtBYTE = 2;
-		const byte fmtINT32 = 3;
-		const byte fmtCHAR = 4;
-		const byte fmtFLOAT = 5;
-		const byte fmtINT64 = 6;
-		const byte fmtTAGGED = 7;
-		const byte fmtNAME8 = 8;
-		const byte fmtNAME16 = 9;
-		const byte fmtNAME16FI = 10;
-		const byte fmtNAME32 = 13;
-		const byte fmtFLTINT = 14;
-		const byte fmtINTINT = 15;
-		const byte fmtINTFLTINT = 18;
-		const byte fmtNAME48 = 19;
-		const byte fmtNAME8I = 20;
-		const byte fmtNAME16I = 21;
-		const byte fmtNAME32I = 22;
-		const byte fmtNAME48I = 23;
-		const byte fmtDUSTRING = 24;
-		const byte fmtFLTFLTINT = 25;
-		const byte fmtFLTINTINT = 26;
-		const byte fmtINTFLTFLTFLT = 27;
-		const byte fmtINTINTINTINT = 29;
-		const byte fmtDWINDOW = 30;
-		const byte fmtFLTFLT = 31;
-		const byte fmtBOOL = 33;
-		const byte fmtINTINTFLTFLT = 34;
-		const byte fmtFLTINTFLTINT = 35;
-		const byte fmtNAME64 = 36;
-		const byte fmtNAME64I = 37;
-		const byte fmtDBLDBL = 40;
-		const byte fmtNAME16DBLDBL = 41;
-		const byte fmtNAME16II = 42;
-		const byte fmtINTINTINT = 43;
-		const byte fmtNAME32DBLDBL = 44;
-		const byte fmtNAME64DBLDBL = 45;
-		const byte fmtDBLDBLDBL = 48;
-		const byte fmtNAME64DBLDBLDBL = 49;
-		const byte fmtNAME64DBL = 54;
-		const byte fmtSTRING = 57;
-		const byte fmtINVALID = 255;
+		internal const byte fmtDOUBLE = 0;
+		internal const byte fmtINT16 = 1;
+		internal const byte fmtBYTE = 2;
+		internal const byte fmtINT32 = 3;
+		internal const byte fmtCHAR = 4;
+		internal const byte fmtFLOAT = 5;
+		internal const byte fmtINT64 = 6;
+		internal const byte fmtTAGGED = 7;
+		internal const byte fmtNAME8 = 8;
+		internal const byte fmtNAME16 = 9;
+		internal const byte fmtNAME16FI = 10;
+		internal const byte fmtNAME32 = 13;
+		internal const byte fmtFLTINT = 14;
+		internal const byte fmtINTINT = 15;
+		internal const byte fmtINTFLTINT = 18;
+		internal const byte fmtNAME48 = 19;
+		internal const byte fmtNAME8I = 20;
+		internal const byte fmtNAME16I = 21;
+		internal const byte fmtNAME32I = 22;
+		internal const byte fmtNAME48I = 23;
+		internal const byte fmtDUSTRING = 24;
+		internal const byte fmtFLTFLTINT = 25;
+		internal const byte fmtFLTINTINT = 26;
+		internal const byte fmtINTFLTFLTFLT = 27;
+		internal const byte fmtINTINTINTINT = 29;
+		internal const byte fmtDWINDOW = 30;
+		internal const byte fmtFLTFLT = 31;
+		internal const byte fmtBOOL = 33;
+		internal const byte fmtINTINTFLTFLT = 34;
+		internal const byte fmtFLTINTFLTINT = 35;
+		internal const byte fmtNAME64 = 36;
+		internal const byte fmtNAME64I = 37;
+		internal const byte fmtDBLDBL = 40;
+		internal const byte fmtNAME16DBLDBL = 41;
+		internal const byte fmtNAME16II = 42;
+		internal const byte fmtINTINTINT = 43;
+		internal const byte fmtNAME32DBLDBL = 44;
+		internal const byte fmtNAME64DBLDBL = 45;
+		internal const byte fmtDBLDBLDBL = 48;
+		internal const byte fmtNAME64DBLDBLDBL = 49;
+		internal const byte fmtNAME64DBL = 54;
+		internal const byte fmtSTRING = 57;
+		internal const byte fmtINVALID = 255;
 
 		//base offset added to a format code in the data type struct
 		const int dataBase = 512;
@@ -1076,7 +1076,7 @@ namespace tine
 			tdts.dTag = new char[tagLength];
 			if (dataTag != null)
 			{
-				int fLen = 16;
+				int fLen = tagLength;
 				if (dataTag.Length < fLen)
 					fLen = dataTag.Length;
 				Array.Copy(dataTag.ToCharArray(), tdts.dTag, fLen);
