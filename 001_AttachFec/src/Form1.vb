@@ -128,7 +128,7 @@ openFailure:
 
     Public Sub SendCmdToFec(ByVal cmdString As String)
         Dim bytesWritten, bytesRead As Integer
-        Dim textReadBuffer As New StringBuilder(cmdString)
+        Dim textWriteBuffer As New StringBuilder(cmdString)
         Dim bytesToRead, totalAvailableBytes, BytesWrittenOrRead As Integer
         Dim retVal As SafeFileHandle
         Dim pipeString As String
@@ -137,10 +137,9 @@ openFailure:
             sa.bInheritHandle = 0
             sa.lpSecurityDescriptor = Nothing
             sa.nLength = Len(sa)
-            ' &HC0000000 is GENERIC_READ Or GENERIC_WRITE.
             ' Opened for synchronous I/O, so each read and write has completed, with its byte count, when
             ' the call returns.
-            pipeHandle = CreateFile(PipeName, &HC0000000, EFileShare.FILE_SHARE_NONE, Nothing, ECreationDisposition.OPEN_EXISTING, EFileAttributes.FILE_ATTRIBUTE_NORMAL, Nothing)
+            pipeHandle = CreateFile(PipeName, GENERIC_READ Or GENERIC_WRITE, EFileShare.FILE_SHARE_NONE, Nothing, ECreationDisposition.OPEN_EXISTING, EFileAttributes.FILE_ATTRIBUTE_NORMAL, Nothing)
             If pipeHandle.IsInvalid Then
                 statusLabel.Text = "invalid pipeHandle " + Str(Marshal.GetLastWin32Error())
                 Exit Sub
@@ -156,7 +155,7 @@ openFailure:
         rwOverlapped.EventHandle = hWriteEvent
 
         bytesToRead = Len(cmdString)
-        retVal = WriteFile(pipeHandle, textReadBuffer, bytesToRead, BytesWrittenOrRead, rwOverlapped)
+        retVal = WriteFile(pipeHandle, textWriteBuffer, bytesToRead, BytesWrittenOrRead, rwOverlapped)
         If Not retVal.IsInvalid Then
             statusLabel.Text = "request = " + cmdString + " sent. Length of message = " + Str(BytesWrittenOrRead)
         Else
