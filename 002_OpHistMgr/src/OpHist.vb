@@ -220,7 +220,7 @@ Public Class OpHist
     ''' The structures are registered before GetStateServerContexts because selecting the first
     ''' context there fires the context handler, which reads into these arrays at once.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub OpHist_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
 
         ' tnull stands for "no data" on whichever side a link does not use.
@@ -694,11 +694,11 @@ Public Class OpHist
     End Function
 
     ''' <summary>
-    ''' Despite its name this handles SelectedIndexChanged, so it also runs for the initial
-    ''' selection made in GetStateServerContexts. The state selection below is made only after every
-    ''' procedure has its state list, because StatesListChanged searches those lists.
+    ''' Also runs for the initial selection made in GetStateServerContexts. The state selection
+    ''' below is made only after every procedure has its state list, because StatesListChanged
+    ''' searches those lists.
     ''' </summary>
-    Private Sub contextCombo_SelectionChangeCommitted(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextCombo.SelectedIndexChanged
+    Private Sub contextCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles contextCombo.SelectedIndexChanged
 
         Dim i, status, listsize As Integer
 
@@ -929,7 +929,7 @@ Public Class OpHist
         'get the list of parameters; currentIndex already points to the selected index
         If configs(k).cfgListSize = 0 Then
 
-            status = Me.GetConfigListFromServer(CInt(CfgList.SelectedIndex))
+            status = Me.GetConfigListFromServer(CfgList.SelectedIndex)
         End If
 
         Me.ParamList.Items.Clear()
@@ -947,7 +947,7 @@ Public Class OpHist
 
         'get the list of profiles
         If configs(k).prfListSize = 0 Then
-            status = Me.GetProfileListFromServer(CInt(CfgList.SelectedIndex))
+            status = Me.GetProfileListFromServer(CfgList.SelectedIndex)
         End If
 
         Me.ProfileList.Items.Clear()
@@ -1408,7 +1408,7 @@ Public Class OpHist
             ' mismatch and the records are re-registered.
             status = TQuery.GetPropertyInformation(archSrv, "STATECNT", scoreProp, scorePropListSize)
             If status = 0 Then
-                scores = CInt(scoreProp(0).prpSize)
+                scores = scoreProp(0).prpSize
             End If
 
             ' Records are re-registered only when the archive's STATECNT size differs from the

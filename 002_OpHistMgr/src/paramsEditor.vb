@@ -51,7 +51,7 @@ Public Class paramsEditor
         If ParamList.SelectedIndex < 0 Then Exit Sub
         Dim iCfg As Integer = OpHist.CfgList.SelectedIndex
         Dim device As String
-        Dim icallback As Integer
+        Dim foundIndex As Integer
         Dim idevice As Integer = ParamList.SelectedIndex
 
         ' ParamList indexes map one-to-one onto cfgList, so both must keep the same order.
@@ -61,14 +61,14 @@ Public Class paramsEditor
 
         ' Selecting the property reloads devices and resets the description, so the device and
         ' description must be set after it.
-        icallback = paramPrpBox.FindStringExact(prp)
-        If icallback >= 0 Then
-            paramPrpBox.SelectedIndex = icallback
+        foundIndex = paramPrpBox.FindStringExact(prp)
+        If foundIndex >= 0 Then
+            paramPrpBox.SelectedIndex = foundIndex
         End If
 
-        icallback = paramDevBox.FindStringExact(device)
-        If icallback >= 0 Then
-            paramDevBox.SelectedIndex = icallback
+        foundIndex = paramDevBox.FindStringExact(device)
+        If foundIndex >= 0 Then
+            paramDevBox.SelectedIndex = foundIndex
         End If
 
         paramTagBox.Text = desc
