@@ -78,7 +78,7 @@ Public Class slicesEditor
                     End If
                     concatProcs += OpHist.GetTrimmedString(procList.Items.Item(index))
 
-                    OpHist.SliceList.Items.Add(New String(CType(procList.Items.Item(index), Char())))
+                    OpHist.SliceList.Items.Add(procList.Items.Item(index))
                 Next
                 newProfile.states = OpHist.GetFilledCharArray(concatProcs, 512)
                 ReDim Preserve OpHist.configs(initialConfigIndex).prfList(len)
