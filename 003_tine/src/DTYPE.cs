@@ -21,17 +21,14 @@ namespace tine
 	}
 
 	/// <summary>
-	/// Keeps a managed object (mmRef) together with the unmanaged buffer of its native size (umRef),
-	/// which is freed with it.
+	/// The unmanaged buffer of a managed object's native size (umRef), freed with its entry.
 	/// </summary>
 	public class MemMgr
 	{
-		public object mmRef;
 		public IntPtr umRef;
 
 		public MemMgr(object data, int size)
 		{
-			mmRef = data;
 			umRef = Marshal.AllocHGlobal(size);
 			Marshal.Copy(new byte[size], 0, umRef, size);
 		}
